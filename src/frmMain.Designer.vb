@@ -155,6 +155,7 @@ Partial Class frmMain
         '
         'DbTimer
         '
+        Me.DbTimer.Enabled = True
         Me.DbTimer.Interval = 360000
         '
         'lblLinie

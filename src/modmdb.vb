@@ -3,7 +3,8 @@ Imports System.Globalization
 Module modmdb
     Dim culture As CultureInfo
     ''' <summary>
-    ''' Returns the highest ReportID. The aggregate yields a single row, so the loop assigns once.
+    ''' Returns the highest ReportID, or 0 while Reports is empty (Max then gives NULL). The aggregate
+    ''' yields a single row, so the loop assigns once.
     ''' </summary>
     Public Function GetMaxRNr() As Integer
         GetMaxRNr = 0
@@ -17,7 +18,7 @@ Module modmdb
             Conn.Open()
             RS = CMD.ExecuteReader
             Do While RS.Read
-                GetMaxRNr = RS.Item(0).ToString
+                GetMaxRNr = Val(RS.Item(0).ToString)
             Loop
             RS.Close()
         End Using
