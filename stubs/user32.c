@@ -3,7 +3,6 @@
  * A window handle is the X window id. Only EnumWindows, GetWindowTextA, GetWindowTextLengthA,
  * ShowWindow, SetWindowPos, SetActiveWindow and SetForegroundWindow are here. */
 #include <X11/Xlib.h>
-#include <X11/Xutil.h>
 #include <stdint.h>
 #include <string.h>
 

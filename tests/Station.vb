@@ -25,7 +25,7 @@ Friend Class Station
             "LogDatei=" & Dir & "/app.log", "LogLevel=1", "ExportPfad=" & Dir & "/export/", "lfdnr=0",
             "I9500Mdb=" & Dir & "/I9500.db", "I9500Exe=/bin/true", "I9500Name=no-such-verifier",
             "Separator=;", "Dezimal=.", "PrgPos=links", "PrgLitho=Litho", "PrgLine=Linie", "PrgDeco=Deco",
-            "PrgStat1_1=Pause", "PrgStat1_2=Export", "PrgStat2_1=Nr. ",
+            "PrgStat1_1=Pause", "PrgStat1_2=Export", "PrgStat2_1=Nr.",
             "PrgLineDeco1=L1D1", "PrgLineDeco2=L1D2", "PrgLineDeco3=L2D1", "CSVLine1=1", "CSVDeco1=1",
             "CSVLine2=1", "CSVDeco2=2", "CSVLine3=2", "CSVDeco3=1"}))
     End Sub
@@ -61,7 +61,6 @@ Friend Class Station
             Sql("INSERT INTO ReportData VALUES (@0, 1, @1, @2, @3)", id, i, nv(0), nv(1))
         Next
     End Sub
-
 
     ''' <summary>Shows frmMain with this App.ini, runs the test on its thread, then disposes it.</summary>
     Public Sub Run(test As Action)
