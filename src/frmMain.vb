@@ -704,7 +704,8 @@ AppError:
 
     Private Sub btnLitho_Click(sender As Object, e As EventArgs) Handles btnLitho.Click
         ' A number already in the history isn't added again. The box still turns green to confirm
-        ' it.
+        ' it. A text that txtLitho_Validating refuses gets no further, as PerformClick does on .NET.
+        If txtLitho.Text.Length > 20 Then Exit Sub
         If Not LithoSource.Contains(txtLitho.Text.Trim) Then
             If LithoSource.Count >= 10 Then
                 ' When the history already holds ten or more entries, this loop removes index 9

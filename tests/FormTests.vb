@@ -58,6 +58,9 @@ Public Class FormTests
                    Assert.Contains("Fehlerhafte Eingabe", st.Boxes)
                    Assert.Same(f.txtLitho, f.ActiveControl)
                    Assert.Equal("12aB", st.Ini("PrgLithoNr"))
+                   Assert.Equal("", st.Ini("PrgLithoNr2"))
+                   Assert.Equal(2, f.lvLitho.Items.Count)
+                   Assert.NotEqual(Color.Green, f.txtLitho.BackColor)
                End Sub)
     End Sub
 
