@@ -329,7 +329,9 @@ AppError:
                 LithoSource.Add(Tmpstr.Trim)
             End If
         Next
-        LithoSource.Distinct()
+        LithoSourceList.AddRange(LithoSource.Distinct())
+        LithoSource.Clear()
+        LithoSource.AddRange(LithoSourceList)
 
         LithoSource.Sort()
 
@@ -645,7 +647,7 @@ AppError:
 
     Private Sub txtLitho_Validating(sender As Object, e As CancelEventArgs) Handles txtLitho.Validating
         If txtLitho.Text.Length > 20 Then
-            MsgBox("Bitte ein Zahl eingeben, maximal 20 Stellen.", vbSystemModal + vbCritical + vbOKOnly + vbQuestion, "Fehlerhafte Eingabe")
+            MsgBox("Bitte ein Zahl eingeben, maximal 20 Stellen.", vbSystemModal + vbCritical + vbOKOnly, "Fehlerhafte Eingabe")
             ' Cancelling keeps focus in the box until the text is 20 characters or shorter.
             e.Cancel = True
         Else
@@ -703,10 +705,11 @@ AppError:
     End Sub
 
     Private Sub btnLitho_Click(sender As Object, e As EventArgs) Handles btnLitho.Click
-        ' A number already in the history isn't added again. The box still turns green to confirm
-        ' it. A text that txtLitho_Validating refuses gets no further, as PerformClick does on .NET.
+        ' A number already in the history, or an empty box, isn't added. The box still turns green
+        ' to confirm it. A text that txtLitho_Validating refuses gets no further, as PerformClick
+        ' does on .NET.
         If txtLitho.Text.Length > 20 Then Exit Sub
-        If Not LithoSource.Contains(txtLitho.Text.Trim) Then
+        If txtLitho.Text.Trim.Length > 0 AndAlso Not LithoSource.Contains(txtLitho.Text.Trim) Then
             If LithoSource.Count >= 10 Then
                 ' When the history already holds ten or more entries, this loop removes index 9
                 ' (Count minus 9) times, leaving nine, so the Add below brings it back to ten.
@@ -812,7 +815,11 @@ AppError:
             End If
 
         Catch ex As Exception
+        Finally
             stringFormat.Dispose()
+            bkg.Dispose()
+            del.Dispose()
+            pen.Dispose()
         End Try
 
     End Sub

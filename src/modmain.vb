@@ -82,7 +82,7 @@ Module modmain
         Dim msgbtn As MsgBoxStyle
 
         ' System-modal, so execution waits here until the user confirms.
-        msgbtn = MsgBoxStyle.Critical + MsgBoxStyle.SystemModal + MsgBoxStyle.OkOnly + MsgBoxStyle.Question
+        msgbtn = MsgBoxStyle.Critical + MsgBoxStyle.SystemModal + MsgBoxStyle.OkOnly
         MsgBox(ErrMsg, msgbtn, ErrTitle)
         logadd("Kritisch: " + ErrTitle + ", " + ErrMsg, 1)
         ' Runs after the message and the log entry, so both finish before the forms close.
@@ -94,7 +94,7 @@ Module modmain
     Sub ErrorNormal(ErrMsg As String, Optional ErrTitle As String = "kritischer Fehler")
         Dim msgbtn As MsgBoxStyle
 
-        msgbtn = MsgBoxStyle.Critical + MsgBoxStyle.SystemModal + MsgBoxStyle.OkOnly + MsgBoxStyle.Question
+        msgbtn = MsgBoxStyle.Critical + MsgBoxStyle.SystemModal + MsgBoxStyle.OkOnly
         MsgBox(ErrMsg, msgbtn, ErrTitle)
         logadd("Fehler: " + ErrTitle + ", " + ErrMsg, 1)
     End Sub

@@ -151,10 +151,10 @@ lbl_CSVError:
             arrstr = strau.Split(" ")
             ' A single token such as "3.5/10/660*" splits on "/" into "3.5", "10" and "660". A
             ' right part of "W" becomes "100", and "*" is dropped before conversion. Fewer than
-            ' three parts leaves all three empty.
+            ' three parts, or no Overall grade row, leaves all three empty.
             If arrstr.GetUpperBound(0) = 0 Then
 
-                If Char.IsDigit(arrstr(0), 0) = True Then
+                If arrstr(0).Length > 0 AndAlso Char.IsDigit(arrstr(0), 0) = True Then
                     arrstr2 = arrstr(0).Split("/")
                     If arrstr2.GetUpperBound(0) >= 2 Then
                         Dim temp As Double = arrstr2(0).Trim
@@ -192,9 +192,10 @@ lbl_CSVError:
                     Call ansimm(arrstr(0), strleft)
                 Case 1
                     ' Compares the two characters before the last one, so a first token like
-                    ' "0.330mm," counts as millimetres. Otherwise the value is read as mils only
-                    ' when the second token is "mils".
-                    If (arrstr(0).Substring(arrstr(0).Length - 3, 2) = "mm") Then
+                    ' "0.330mm," counts as millimetres; one shorter than three characters, like
+                    ' "10", does not. Otherwise the value is read as mils only when the second
+                    ' token is "mils".
+                    If (arrstr(0).Length > 2 AndAlso arrstr(0).Substring(arrstr(0).Length - 3, 2) = "mm") Then
                         Call ansimm(arrstr(0), strleft)
                         Call ansiprz(arrstr(1), strmiddle)
                     Else
@@ -406,12 +407,13 @@ lbl_CSVError:
             exportdaten = exportdaten & expfilesep & expquote & strau.Trim & expquote
 
             ' rs(2) is LclTime. Its string form must contain a space: the first token becomes the
-            ' date and the second the time, both in the format of the current culture.
+            ' date and the rest the time, with its AM/PM designator where the current culture has
+            ' one, both in the format of the current culture.
             arrstr = rs(2).ToString.Split(" ")
             Dim strdate As String
             Dim strtime As String
             strdate = arrstr(0)
-            strtime = arrstr(1)
+            strtime = String.Join(" ", arrstr, 1, arrstr.Length - 1)
             strleft = ""
             strmiddle = ""
             ' AktLinie "1" to "8" selects the line and decoder values. Any other value leaves both

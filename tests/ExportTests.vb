@@ -12,18 +12,22 @@ Public Class ExportTests
     <Fact>
     Public Sub NewReportsAreExportedOnTheTimer()
         Dim st As New Station("AktLinie=2", "PrgLithoNr=L42")
-        st.Report(1, "Symbology=GS1 Data Matrix", "Decoded text=(01)09501101530003", "Overall grade=3.5/10/660*")
-        st.Report(2, "Symbology=QR Code", "Decoded text=hello", "Overall grade=4.0/10/660")
         st.Run(Sub()
+                   ' A station clock with AM/PM.
+                   Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
                    st.Form.Timer1.Interval = 100
+                   ' An empty Reports table exports nothing.
+                   Station.Pump(500)
+                   Assert.Equal("0", st.Ini("lfdnr"))
+                   st.Report(1, "Symbology=GS1 Data Matrix", "Decoded text=(01)09501101530003", "Overall grade=3.5/10/660*")
+                   st.Report(2, "Symbology=QR Code", "Decoded text=hello", "Overall grade=4.0/10/660")
                    Station.Pump(1500)
                    Assert.Equal("2", st.Ini("lfdnr"))
                    Assert.Equal("Nr.2", st.Form.lblStatus2.Text)
                    Dim lines As String() = File.ReadAllLines(Path.Combine(st.Dir, "export", "GS1_datamatrix1.csv"))
                    Assert.Equal(String.Join(";", Header), lines(0))
                    Dim row As String() = lines(1).Split(";"c)
-                   Dim taken As String() = New Date(2026, 12, 15, 17, 0, 0).ToString.Split(" "c)
-                   Assert.Equal({"1", "2", "L42", taken(0), taken(1), "GS1 Data Matrix", "(01)09501101530003", "3.5", "10", "660", ""}, row.Take(11))
+                   Assert.Equal({"1", "2", "L42", "12/15/2026", "5:00:00 PM", "GS1 Data Matrix", "(01)09501101530003", "3.5", "10", "660", ""}, row.Take(11))
                    Assert.Equal(Header.Length, row.Length)
                    Assert.Equal("QR Code", Columns(st, "qr", 2, "Symbology", 1)(0))
                    Assert.Contains("ID 2 exportiert nach", File.ReadAllText(Path.Combine(st.Dir, "app.log")))
@@ -38,18 +42,21 @@ Public Class ExportTests
                   "Contrast=3.5 (A) 78%", "Modulation=2.5 (B)")
         st.Report(2, "Symbology=Data Matrix", "Overall grade=2.5/06/W", "Xdim=10.0 mils", "Minimum EC=PASS")
         st.Report(3, "Symbology=Data Matrix", "Overall grade=3.0 (B)", "Xdim=0.330mm", "Minimum EC=62%")
+        st.Report(4, "Symbology=Data Matrix", "Xdim=10 mils")
         st.Run(Sub()
-                   For n As Integer = 1 To 3
+                   For n As Integer = 1 To 4
                        Assert.True(exportreport(n))
                    Next
-                   ' Overall grade: the slash form, W for 100, and the letter form.
+                   ' Overall grade: the slash form, W for 100, the letter form, and none.
                    Assert.Equal({"3,5", "10", "660", ""}, Columns(st, "datamatrix", 1, "Overall grade", 4))
                    Assert.Equal({"2,5", "6", "100", ""}, Columns(st, "datamatrix", 2, "Overall grade", 4))
                    Assert.Equal({"", "", "", "2"}, Columns(st, "datamatrix", 3, "Overall grade", 4))
-                   ' Xdim in mils with a percent, in mils, and in mm.
+                   Assert.Equal({"", "", "", ""}, Columns(st, "datamatrix", 4, "Overall grade", 4))
+                   ' Xdim in mils with a percent, in mils, in mm, and in mils with a short number.
                    Assert.Equal({"0,25", "0,95"}, Columns(st, "datamatrix", 1, "Xdim", 2))
                    Assert.Equal({"0,25", ""}, Columns(st, "datamatrix", 2, "Xdim", 2))
                    Assert.Equal({"0,33", ""}, Columns(st, "datamatrix", 3, "Xdim", 2))
+                   Assert.Equal({"0,25", ""}, Columns(st, "datamatrix", 4, "Xdim", 2))
                    ' PASS/FAIL with a percent and without, and a bare percent that counts as a pass.
                    Assert.Equal({"0", "0,12"}, Columns(st, "datamatrix", 1, "Minimum EC", 2))
                    Assert.Equal({"1", ""}, Columns(st, "datamatrix", 2, "Minimum EC", 2))
