@@ -212,7 +212,7 @@ AppError:
         Exit Sub
     End Sub
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim Tmpstr As String
         Dim v as integer
         Icon = My.Resources.Edit_Yes
@@ -317,7 +317,7 @@ AppError:
         PrgH = GetIniStr("PrgH", "0")
 
         ' The Jet 4.0 OLE DB provider is available only to 32-bit processes.
-        MDBConnString_ = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & I9500Mdb & ";"
+        MDBConnString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & I9500Mdb & ";"
 
         Dim LithoSourceList As New List(Of String)
 

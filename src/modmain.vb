@@ -63,7 +63,7 @@ Module modmain
     Public PrgW As String
     Public PrgH As String
 
-    Public MDBConnString_ As String
+    Public MDBConnString As String
 
     ''' <summary>
     ''' Returns svar + sadd + CrLf without storing it back in svar. With sclear, the caller's

@@ -13,7 +13,7 @@ Module modmdb
         Dim RS As OleDbDataReader
         cQuery = "SELECT Max(ReportID) AS RNr "
         cQuery = cQuery & "FROM Reports "
-        Using Conn As New OleDbConnection(MDBConnString_)
+        Using Conn As New OleDbConnection(MDBConnString)
             CMD = New OleDbCommand(cQuery, Conn)
             Conn.Open()
             RS = CMD.ExecuteReader
@@ -105,7 +105,7 @@ lbl_CSVError:
         query = query & "WHERE ReportID = " & Str(rnr)
         Dim RepDS As New DataSet
 
-        Dim conn As New OleDb.OleDbConnection(MDBConnString_)
+        Dim conn As New OleDb.OleDbConnection(MDBConnString)
         conn.Open()
 
         Dim Cmd As New OleDbCommand(query, conn)
@@ -461,7 +461,7 @@ lbl_CSVError:
     ''' must already exist in ds.
     ''' </summary>
     Public Sub RepUpdate(query As String, tblname As String, ByRef ds As DataSet)
-        Dim conn As New OleDb.OleDbConnection(MDBConnString_)
+        Dim conn As New OleDb.OleDbConnection(MDBConnString)
         conn.Open()
         ds.Tables.Remove(tblname)
         Dim Cmd As New OleDbCommand(query, conn)
