@@ -87,7 +87,7 @@ Public Class frmMain
                 mytitle = tmp
                 myhwnd = hwnd
             End If
-            newwindowlist.Add(Tmpstr.Substring(0, Tmpstr.Length - 1))
+            newwindowlist.Add(tmp)
         End If
         ' Returning True keeps EnumWindows going through every top-level window. If several titles
         ' match a prefix, the last one enumerated wins.
@@ -565,7 +565,7 @@ AppError:
             prgstart -= 1
         End If
         ' Shows the last exported report number after the configured prefix text.
-        lblStatus2.Text = PrgStat2_1 & lfdnr.ToString
+        lblStatus2.Text = PrgStat2_1 & lfdnr
     End Sub
 
 

@@ -130,7 +130,6 @@ lbl_CSVError:
             query = query & "WHERE ReportID = " & Str(rnr) & " "
             query = query & "ORDER BY Category, Sequence"
             Call RepUpdate(query, tblbezrep, RepDS)
-            Dim tblrepdata As DataTable = RepDS.Tables(tblbezrep)
             'set variables for export
             strau = RepGetField("Symbology", tblbezrep, RepDS)
             feldsymbology = strau
@@ -167,7 +166,7 @@ lbl_CSVError:
                         If arrstr2(2) = "W" Then
                             strright = "100"
                         Else
-                            strright = CInt(arrstr2(2).Replace("*", "").ToString.Trim)
+                            strright = CInt(arrstr2(2).Replace("*", "").Trim)
                         End If
                     End If
                 End If
@@ -500,11 +499,7 @@ lbl_CSVError:
         arrstr = repdata.Split(" ")
         If arrstr.GetUpperBound(0) = 1 Then
             str1 = arrstr(0)
-            Dim sname As String
-            sname = arrstr(1)
-            sname = sname.Replace("(", "")
-            sname = sname.Replace(")", "")
-            str2 = sname
+            str2 = arrstr(1).Replace("(", "").Replace(")", "")
         End If
     End Sub
     ''' <summary>
@@ -530,25 +525,22 @@ lbl_CSVError:
     ''' including an empty string, gives an empty string.
     ''' </summary>
     Public Sub ansizen(ByVal repdata As String, ByRef str1 As String)
-        Dim out As String
-        Dim str As String = repdata
-        Select Case str
+        Select Case repdata
             Case "A"
-                out = "1"
+                str1 = "1"
             Case "B"
-                out = "2"
+                str1 = "2"
             Case "C"
-                out = "3"
+                str1 = "3"
             Case "D"
-                out = "4"
+                str1 = "4"
             Case "E"
-                out = "5"
+                str1 = "5"
             Case "F"
-                out = "6"
+                str1 = "6"
             Case Else
-                out = ""
+                str1 = ""
         End Select
-        str1 = out
     End Sub
     ''' <summary>
     ''' Strips "%" and divides by 100 with two decimals, so "78%" gives "0.78" and "100%" gives
