@@ -1,4 +1,4 @@
-''' <summary>Job 6: reports of the database exported to CSV on the timer, and the rules they rest on.</summary>
+''' <summary>Reports of the database exported to CSV on the timer, and the rules they rest on.</summary>
 Public Class ExportTests
 
     Private Shared ReadOnly Header As String() = GetRepFelder(";").Split(";"c)

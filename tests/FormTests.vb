@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 to 5 and 8 to 10: frmMain as the program starts it, driven by real X input.</summary>
+''' <summary>frmMain as the program starts it, driven by real X input.</summary>
 Public Class FormTests
 
     <Fact>

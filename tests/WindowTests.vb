@@ -1,4 +1,4 @@
-''' <summary>Job 7: the verifier stand-in is started and its window kept at I9500X/Y/W/H, in front.</summary>
+''' <summary>The verifier stand-in is started and its window kept at I9500X/Y/W/H, in front.</summary>
 Public Class WindowTests
 
     Private Shared Function Output(file As String, args As String) As String
