@@ -50,7 +50,7 @@ Public Class frmMain
     Public Declare Function GetWindowText Lib "user32.dll" Alias "GetWindowTextA" (ByVal hwnd As IntPtr, ByVal lpString As String, ByVal cch As Int32) As Int32
     Public Declare Function GetWindowTextLength Lib "user32.dll" Alias "GetWindowTextLengthA" (ByVal hwnd As IntPtr) As Int32
     Public Declare Function GetWindowLong Lib "user32.dll" Alias "GetWindowLongA" (ByVal hwnd As IntPtr, ByVal nIndex As Int32) As Int32
-    Public Declare Function GetParent Lib "user32.dll" (ByVal intptr As IntPtr) As IntPtr
+    Public Declare Function GetParent Lib "user32.dll" (ByVal hwnd As IntPtr) As IntPtr
     Private windowtitle As String
     Private windowhwnd As IntPtr
     Private mytitle As String
